@@ -114,7 +114,7 @@ class Session(socketserver.StreamRequestHandler):
         offset, length = struct.unpack_from("<HH", message, 68)
         name = text(message[offset:offset + 2 * length])
         path = os.path.join(DATA, name + ".db")
-        if not name or os.path.dirname(name) or not os.path.isfile(path):
+        if not name or not os.path.isfile(path):
             self.send(error(4060, 'Cannot open database "%s" requested by the login. The login failed.' % name, 11))
             return None
         database = sqlite3.connect(":memory:", isolation_level=None)
