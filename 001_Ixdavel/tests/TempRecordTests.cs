@@ -76,9 +76,16 @@ namespace Ixdavel.Tests
 		static string WriteToMissingTable ()
 		{
 			TempRecord record = RecordWithEveryField ();
-			var error = Assert.Throws<SqlException> (() => record.Write (Server, "Scans", "dbo.NoSuchTable"));
-			Assert.Equal (208, error.Number);
-			return LogFileOf (record);
+			try
+			{
+				record.Write (Server, "Scans", "dbo.NoSuchTable");
+			}
+			catch (SqlException error)
+			{
+				Assert.Equal (208, error.Number);
+				return LogFileOf (record);
+			}
+			throw new Xunit.Sdk.XunitException ("Write to a missing table did not throw a SqlException");
 		}
 
 		[Fact]
