@@ -1,8 +1,7 @@
 // Example: writes one scanned contact with TempRecord and prints its ContactId.
 // Usage: mono Ixdavel.Example.exe SERVER DATABASE TABLE [Field=value ...], each Field one of
-// TempRecord's fields (NameFirst, Email, ...); a field not given is written as an empty string.
+// TempRecord's fields (NameFirst, Email, ...); a field not given is written as NULL.
 using System;
-using System.Reflection;
 using Ixdavel;
 
 static class Program
@@ -10,10 +9,6 @@ static class Program
 	static void Main (string[] args)
 	{
 		TempRecord record = new TempRecord ();
-		foreach (FieldInfo field in typeof (TempRecord).GetFields ())
-		{
-			field.SetValue (record, "");
-		}
 		for (int index = 3; index < args.Length; index++)
 		{
 			string[] pair = args[index].Split (new[] { '=' }, 2);

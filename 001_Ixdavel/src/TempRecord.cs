@@ -31,6 +31,7 @@ namespace Ixdavel
 		private readonly string _userId;
 		private bool anyError2Log;
 		private string log_file;
+		private TextWriterTraceListener myTextListener;
 
 		/// <summary>
 		/// The log file is kept only when a catch block flagged an error; a run without errors
@@ -38,6 +39,10 @@ namespace Ixdavel
 		/// </summary>
 		~TempRecord ()
 		{
+			// The listener is removed and closed first, so the file is no longer open when it is
+			// deleted and later instances no longer write to it.
+			Trace.Listeners.Remove (myTextListener);
+			myTextListener?.Close ();
 			if (!anyError2Log)
 			{
 				File.Delete(log_file);
@@ -62,10 +67,11 @@ namespace Ixdavel
 
 			// Create new TextWriterTraceListener using file as the output
 			// stream and adding it to the Listeners collection. 
-			TextWriterTraceListener myTextListener = 
+			myTextListener = 
 				new TextWriterTraceListener (log_file);
 			// Trace.Listeners is shared by the whole process, so every instance adds one more
-			// listener and later trace output goes to every log file added so far.
+			// listener and later trace output goes to every log file whose instance is not yet
+			// finalized.
 			Trace.Listeners.Add (myTextListener);
 
 			// Write output to the file.
@@ -153,82 +159,82 @@ namespace Ixdavel
 
 			SqlParameter firstnameParameter = new SqlParameter ();
 			firstnameParameter.ParameterName = "@ColNameFirst";
-			firstnameParameter.Value = NameFirst;
+			firstnameParameter.Value = (object) NameFirst ?? DBNull.Value;
 			myCommand.Parameters.Add (firstnameParameter);
 
 			SqlParameter lastnameParameter = new SqlParameter ();
 			lastnameParameter.ParameterName = "@ColNameLast";
-			lastnameParameter.Value = NameLast;
+			lastnameParameter.Value = (object) NameLast ?? DBNull.Value;
 			myCommand.Parameters.Add (lastnameParameter);
 
 			SqlParameter jobtitleParameter = new SqlParameter ();
 			jobtitleParameter.ParameterName = "@ColJobTitle";
-			jobtitleParameter.Value = JobTitle;
+			jobtitleParameter.Value = (object) JobTitle ?? DBNull.Value;
 			myCommand.Parameters.Add (jobtitleParameter);
 
 			SqlParameter companyParameter = new SqlParameter ();
 			companyParameter.ParameterName = "@ColCompanyName";
-			companyParameter.Value = CompanyName;
+			companyParameter.Value = (object) CompanyName ?? DBNull.Value;
 			myCommand.Parameters.Add (companyParameter);
 
 			SqlParameter addresscityParameter = new SqlParameter ();
 			addresscityParameter.ParameterName = "@ColAddressCity";
-			addresscityParameter.Value = AddressCity;
+			addresscityParameter.Value = (object) AddressCity ?? DBNull.Value;
 			myCommand.Parameters.Add (addresscityParameter);
 
 			SqlParameter addressstateParameter = new SqlParameter ();
 			addressstateParameter.ParameterName = "@ColAddressState";
-			addressstateParameter.Value = AddressState;
+			addressstateParameter.Value = (object) AddressState ?? DBNull.Value;
 			myCommand.Parameters.Add (addressstateParameter);
 
 			SqlParameter addressstreetandnumberParameter = new SqlParameter ();
 			addressstreetandnumberParameter.ParameterName = "@ColAddressStreetAndNumber";
-			addressstreetandnumberParameter.Value = AddressStreetAndNumber;
+			addressstreetandnumberParameter.Value = (object) AddressStreetAndNumber ?? DBNull.Value;
 			myCommand.Parameters.Add (addressstreetandnumberParameter);
 
 			SqlParameter addresszipcodeParameter = new SqlParameter ();
 			addresszipcodeParameter.ParameterName = "@ColAddressZipCode";
-			addresszipcodeParameter.Value = AddressZipCode;
+			addresszipcodeParameter.Value = (object) AddressZipCode ?? DBNull.Value;
 			myCommand.Parameters.Add (addresszipcodeParameter);
 
 			SqlParameter addresscountryParameter = new SqlParameter ();
 			addresscountryParameter.ParameterName = "@ColAddressCountry";
-			addresscountryParameter.Value = AddressCountry;
+			addresscountryParameter.Value = (object) AddressCountry ?? DBNull.Value;
 			myCommand.Parameters.Add (addresscountryParameter);
 
 			SqlParameter emailParameter = new SqlParameter ();
 			emailParameter.ParameterName = "@ColEmail";
-			emailParameter.Value = Email;
+			emailParameter.Value = (object) Email ?? DBNull.Value;
 			myCommand.Parameters.Add (emailParameter);
 
 			SqlParameter webpageParameter = new SqlParameter ();
 			webpageParameter.ParameterName = "@ColWebPage";
-			webpageParameter.Value = WebPage;
+			webpageParameter.Value = (object) WebPage ?? DBNull.Value;
 			myCommand.Parameters.Add (webpageParameter);
 
 			SqlParameter phoneworkParameter = new SqlParameter ();
 			phoneworkParameter.ParameterName = "@ColPhoneWork";
-			phoneworkParameter.Value = PhoneWork;
+			phoneworkParameter.Value = (object) PhoneWork ?? DBNull.Value;
 			myCommand.Parameters.Add (phoneworkParameter);
 
 			SqlParameter phonemobileParameter = new SqlParameter ();
 			phonemobileParameter.ParameterName = "@ColPhoneMObile";
-			phonemobileParameter.Value = PhoneMobile;
+			phonemobileParameter.Value = (object) PhoneMobile ?? DBNull.Value;
 			myCommand.Parameters.Add (phonemobileParameter);
 
 			SqlParameter phonehomeParameter = new SqlParameter ();
 			phonehomeParameter.ParameterName = "@ColPhoneHome";
-			phonehomeParameter.Value = PhoneHome;
+			phonehomeParameter.Value = (object) PhoneHome ?? DBNull.Value;
 			myCommand.Parameters.Add (phonehomeParameter);
 
 			SqlParameter faxParameter = new SqlParameter ();
 			faxParameter.ParameterName = "@ColFax";
-			faxParameter.Value = Fax;
+			faxParameter.Value = (object) Fax ?? DBNull.Value;
 			myCommand.Parameters.Add (faxParameter);
 
 			SqlParameter skypeParameter = new SqlParameter ();
 			skypeParameter.ParameterName = "@ColSkype";
-			skypeParameter.Value = Skype;
+			skypeParameter.Value = (object) Skype ?? DBNull.Value;
 			myCommand.Parameters.Add (skypeParameter);
 
 			try {

@@ -2,6 +2,7 @@
 // (stubs/sqlserver/start, database Scans made from 001_Ixdavel/sql/Contacts.sql).
 using System;
 using System.Data.SqlClient;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -40,20 +41,23 @@ namespace Ixdavel.Tests
 		}
 
 		[MethodImpl (MethodImplOptions.NoInlining)]
-		static string[] WriteRecordWithEveryField (out string logFile)
+		static string[] WriteRecordWithEveryField (out string logFile, out TraceListener listener)
 		{
 			TempRecord record = RecordWithEveryField ();
+			listener = Trace.Listeners[Trace.Listeners.Count - 1];
+			record.Skype = null;
 			record.Write (Server, "Scans", "dbo.Contacts");
 			logFile = LogFileOf (record);
 			Assert.Contains ("Try to execute Sql query", File.ReadAllText (logFile));
-			return new[] { record.ContactId, record.UserId }.Concat (typeof (TempRecord).GetFields ().Select (field => field.Name + " value")).ToArray ();
+			return new[] { record.ContactId, record.UserId }.Concat (typeof (TempRecord).GetFields ().Select (field => (string) field.GetValue (record))).ToArray ();
 		}
 
 		[Fact]
 		public void WriteInsertsAllEighteenColumnsAndTheLogGoesWithTheRecord ()
 		{
 			string logFile;
-			string[] expected = WriteRecordWithEveryField (out logFile);
+			TraceListener listener;
+			string[] expected = WriteRecordWithEveryField (out logFile, out listener);
 
 			Assert.True (Guid.TryParse (expected[0], out _));
 			Assert.Equal (Environment.UserName, expected[1]);
@@ -65,11 +69,12 @@ namespace Ixdavel.Tests
 				using (SqliteDataReader reader = command.ExecuteReader ())
 				{
 					Assert.True (reader.Read ());
-					Assert.Equal (expected, Enumerable.Range (0, Columns.Length).Select (reader.GetString));
+					Assert.Equal (expected, Enumerable.Range (0, Columns.Length).Select (index => reader.IsDBNull (index) ? null : reader.GetString (index)));
 				}
 			}
 			CollectFinalizedRecords ();
 			Assert.False (File.Exists (logFile));
+			Assert.DoesNotContain (listener, Trace.Listeners.Cast<TraceListener> ());
 		}
 
 		[MethodImpl (MethodImplOptions.NoInlining)]

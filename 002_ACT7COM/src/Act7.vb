@@ -69,6 +69,8 @@ Public Class Act7
             Catch objException2 As Exception
                 MessageBox.Show(objException2.Message, "Solnevio (LoginToACTDatabase)")
                 Throw objException2
+            Finally
+                FormLogon.Dispose()
             End Try
 
 
@@ -93,13 +95,16 @@ Public Class Act7
                 nText = ""
                 For i = 0 To CtcNotes.Count - 1
                     N = CtcNotes.Item(i)
-                    ' Each note goes into the same RichTextBox, so rtb.Text holds every converted
-                    ' note so far. Text that is not valid RTF falls back to the raw note text.
+                    ' Each note goes into the same RichTextBox, so rtb.Text holds every note so far.
+                    ' Text that is not valid RTF falls back to the raw note text. A failed insert can
+                    ' leave the RichTextBox unusable, so a new one takes the text so far.
                     Try
                         rtb.SelectedRtf = N.NoteText
                         nText = rtb.Text
                     Catch objWTFException As Exception
                         nText = nText & vbCrLf & N.NoteText
+                        rtb = New RichTextBox
+                        rtb.SelectedText = nText
                     End Try
                 Next i
                 Return nText

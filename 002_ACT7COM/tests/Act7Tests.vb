@@ -1,5 +1,7 @@
 Imports System.IO
+Imports System.Reflection
 Imports Act.Framework
+Imports Act.Framework.Notes
 Imports Act.Framework.SupplementalFiles
 Imports ACT7COM
 Imports Xunit
@@ -78,6 +80,19 @@ Public Class Act7Tests
         Assert.Equal("Met at the fair", act.GetContactFieldValue("NOTES", 1).Trim())
         Assert.Equal("", act.GetContactFieldValue("NOTES", 2))
         Assert.Empty(Titles)
+    End Sub
+
+    <Fact>
+    Public Sub ANoteThatIsNotValidRtfIsKeptWithTheNoteAfterIt()
+        LogOn("ann=")
+        AddContact("Ann", "{\rtf1\ansi{\fonttbl", "")
+        Dim framework As ActFramework = GetType(Act7).GetField("ActFwk", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(act)
+        framework.Notes.CreateNote(New NoteType(SystemNoteType.Contact), "{\rtf1 Call back\par}", Date.Now, False,
+            framework.Contacts.GetContacts(Nothing).Item(0))
+
+        Dim notes As String = act.GetContactFieldValue("NOTES", 1)
+        Assert.Contains("{\rtf1\ansi{\fonttbl", notes)
+        Assert.EndsWith("Call back", notes.Trim())
     End Sub
 
     <Fact>
