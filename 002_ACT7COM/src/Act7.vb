@@ -37,7 +37,7 @@ Public Class Act7
             End If
 
             ' the actframework object must be instantiated prior to using it
-            ACTFwk.LogOn(sPAD)
+            ActFwk.LogOn(sPAD)
 
         Catch objException As Exception
             Dim FormLogon As LogonForm
@@ -59,7 +59,7 @@ Public Class Act7
             Try
                 ' Only OK proceeds. Cancel becomes an exception so callers see logon failing.
                 If FormLogon.DialogResult = DialogResult.OK Then
-                    ACTFwk.LogOn(sPAD, sUsr, sPsw)
+                    ActFwk.LogOn(sPAD, sUsr, sPsw)
                 Else
                     Throw New Exception("login cancelled")
                 End If
@@ -91,7 +91,7 @@ Public Class Act7
             ' NOTES is not a contact field. It gathers all notes of the contact instead.
             If FieldName = "NOTES" Then
                 CtcNoteType = New NoteType(SystemNoteType.Contact)
-                CtcNotes = ACTFwk.Notes.GetNotes(Nothing, MyContact)
+                CtcNotes = ActFwk.Notes.GetNotes(Nothing, MyContact)
                 nText = ""
                 For i = 0 To CtcNotes.Count - 1
                     N = CtcNotes.Item(i)
@@ -112,7 +112,7 @@ Public Class Act7
 
             Dim fld As MutableEntityFieldDescriptor
 
-            fld = ACTFwk.Contacts.GetContactFieldDescriptor(FieldName, True)
+            fld = ActFwk.Contacts.GetContactFieldDescriptor(FieldName, True)
             Dim fldvalue As Object
 
             fldvalue = fld.GetValue(MyContact)
@@ -142,7 +142,7 @@ Public Class Act7
 
         Try
 
-            Dim ctc As Contact = ACTFwk.Contacts.CreateContact
+            Dim ctc As Contact = ActFwk.Contacts.CreateContact
             ' Ann and Lee give "Ann Lee". An empty first name leaves a leading space.
             ctc.FullName = first & " " & last
             ctc.Fields("TBL_CONTACT.MOBILE_PHONE", True) = mobile
@@ -165,7 +165,7 @@ Public Class Act7
             If Not note = "" Then
                 Dim Cntctnote As NoteType
                 Cntctnote = New NoteType(Notes.SystemNoteType.Contact)
-                ACTFwk.Notes.CreateNote(Cntctnote, note, Date.Now, False, ctc)
+                ActFwk.Notes.CreateNote(Cntctnote, note, Date.Now, False, ctc)
             End If
 
             ' attach the image to the contact (uses a history event.)
@@ -177,10 +177,10 @@ Public Class Act7
                 Dim title1 As String
                 description = ""
                 title1 = "picture"
-                nType = ACTFwk.Histories.GetHistoryType("Access")
+                nType = ActFwk.Histories.GetHistoryType("Access")
                 ' attach is a file path. The picture is linked through a history of type "Access".
-                att = ACTFwk.SupplementalFileManager.CreateAttachment(AttachmentMate.File, attach, title1, False)
-                his = ACTFwk.Histories.CreateHistory(ctc, Guid.Empty, nType, False, Date.Now, Date.Now, description, "", att)
+                att = ActFwk.SupplementalFileManager.CreateAttachment(AttachmentMate.File, attach, title1, False)
+                his = ActFwk.Histories.CreateHistory(ctc, Guid.Empty, nType, False, Date.Now, Date.Now, description, "", att)
                 his.Update()
             End If
 
@@ -205,7 +205,7 @@ Public Class Act7
         Try
 
             ' Loads the whole contact list on every call.
-            Dim myContacts As ContactList = ACTFwk.Contacts.GetContacts(Nothing)
+            Dim myContacts As ContactList = ActFwk.Contacts.GetContacts(Nothing)
             CountContacts = myContacts.Count
 
         Catch objException As Exception
@@ -218,7 +218,7 @@ Public Class Act7
     Public Function GetContactFieldValue(ByVal FieldName As String, ByVal pos As Long) As String
         Try
 
-            Dim myContacts As ContactList = ACTFwk.Contacts.GetContacts(Nothing)
+            Dim myContacts As ContactList = ActFwk.Contacts.GetContacts(Nothing)
             ' pos is 1-based: pos 1 reads Item(0).
             Dim MyContact As Contact = myContacts.Item(pos - 1)
             Dim value As String = GetFieldValue(MyContact, Replace(FieldName, """", ""))
