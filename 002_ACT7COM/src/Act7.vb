@@ -63,9 +63,9 @@ Public Class Act7
                 Else
                     Throw New Exception("login cancelled")
                 End If
-            Catch objISex As InvalidLogonException
-                MessageBox.Show(objISex.Message, "Solnevio (InvalidLogonException)")
-                Throw objISex
+            Catch objInvalidLogonException As InvalidLogonException
+                MessageBox.Show(objInvalidLogonException.Message, "Solnevio (InvalidLogonException)")
+                Throw objInvalidLogonException
             Catch objException2 As Exception
                 MessageBox.Show(objException2.Message, "Solnevio (LoginToACTDatabase)")
                 Throw objException2
@@ -101,7 +101,7 @@ Public Class Act7
                     Try
                         rtb.SelectedRtf = N.NoteText
                         nText = rtb.Text
-                    Catch objWTFException As Exception
+                    Catch objRtfException As Exception
                         nText = nText & vbCrLf & N.NoteText
                         rtb = New RichTextBox
                         rtb.SelectedText = nText
@@ -184,15 +184,15 @@ Public Class Act7
                 his.Update()
             End If
 
-        Catch rcdNotLoggedOn As NotLoggedOnException
-            MessageBox.Show(rcdNotLoggedOn.Message, "Solnevio (AddContact)")
-            Throw rcdNotLoggedOn
-        Catch axcException As AttachmentException
-            MessageBox.Show(axcException.Message, "Solnevio (AddContact)")
-            Throw axcException
-        Catch rcdEntityPermDenied As PermissionDeniedException
-            MessageBox.Show(rcdEntityPermDenied.Message, "Solnevio (AddContact)")
-            Throw rcdEntityPermDenied
+        Catch objNotLoggedOnException As NotLoggedOnException
+            MessageBox.Show(objNotLoggedOnException.Message, "Solnevio (AddContact)")
+            Throw objNotLoggedOnException
+        Catch objAttachmentException As AttachmentException
+            MessageBox.Show(objAttachmentException.Message, "Solnevio (AddContact)")
+            Throw objAttachmentException
+        Catch objPermissionDeniedException As PermissionDeniedException
+            MessageBox.Show(objPermissionDeniedException.Message, "Solnevio (AddContact)")
+            Throw objPermissionDeniedException
         Catch objException As Exception
             MessageBox.Show(objException.Message, "Solnevio (AddContact)")
             Throw objException
