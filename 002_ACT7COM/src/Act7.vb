@@ -83,14 +83,12 @@ Public Class Act7
         Dim CtcNotes As NoteList
         Dim i As Long
         Dim N As Note
-        Dim CtcNoteType As NoteType
         Dim nText As String
 
         Try
 
             ' NOTES is not a contact field. It gathers all notes of the contact instead.
             If FieldName = "NOTES" Then
-                CtcNoteType = New NoteType(SystemNoteType.Contact)
                 CtcNotes = ActFwk.Notes.GetNotes(Nothing, MyContact)
                 nText = ""
                 For i = 0 To CtcNotes.Count - 1
@@ -163,9 +161,9 @@ Public Class Act7
 
             ' attach a note if the NOTES field is filled
             If Not note = "" Then
-                Dim Cntctnote As NoteType
-                Cntctnote = New NoteType(Notes.SystemNoteType.Contact)
-                ActFwk.Notes.CreateNote(Cntctnote, note, Date.Now, False, ctc)
+                Dim CtcNoteType As NoteType
+                CtcNoteType = New NoteType(Notes.SystemNoteType.Contact)
+                ActFwk.Notes.CreateNote(CtcNoteType, note, Date.Now, False, ctc)
             End If
 
             ' attach the image to the contact (uses a history event.)
@@ -221,9 +219,7 @@ Public Class Act7
             Dim myContacts As ContactList = ActFwk.Contacts.GetContacts(Nothing)
             ' pos is 1-based: pos 1 reads Item(0).
             Dim MyContact As Contact = myContacts.Item(pos - 1)
-            Dim value As String = GetFieldValue(MyContact, Replace(FieldName, """", ""))
-
-            Return value
+            Return GetFieldValue(MyContact, Replace(FieldName, """", ""))
 
         Catch objException As Exception
             MessageBox.Show(objException.Message & " FieldName=" & FieldName, "Solnevio (GetContactFieldValue)")
