@@ -145,17 +145,17 @@ namespace Ixdavel
 				String.Format ("INSERT INTO {0} (ContactId,UserId,NameFirst,NameLast,JobTitle,CompanyName,AddressCity,AddressState,AddressStreetAndNumber,AddressZipCode,AddressCountry,[E-mail],WebPage,PhoneWork,PhoneMObile,PhoneHome,Fax,Skype) Values(@ColContactId,@ColUserId,@ColNameFirst,@ColNameLast,@ColJobTitle,@ColCompanyName,@ColAddressCity,@ColAddressState,@ColAddressStreetAndNumber,@ColAddressZipCode,@ColAddressCountry,@ColEmail,@ColWebPage,@ColPhoneWork,@ColPhoneMObile,@ColPhoneHome,@ColFax,@ColSkype)", QuoteTableName (table));
 			SqlCommand myCommand = new SqlCommand (sqlInsertString);
 
-			SqlParameter idContacts = new SqlParameter ();
+			SqlParameter contactIdParameter = new SqlParameter ();
 			// Each parameter name must match its placeholder in the Values list exactly, including
 			// "@ColPhoneMObile".
-			idContacts.ParameterName = "@ColContactId";
-			idContacts.Value = ContactId;
-			myCommand.Parameters.Add (idContacts);
+			contactIdParameter.ParameterName = "@ColContactId";
+			contactIdParameter.Value = ContactId;
+			myCommand.Parameters.Add (contactIdParameter);
 
-			SqlParameter idUsers = new SqlParameter ();
-			idUsers.ParameterName = "@ColUserId";
-			idUsers.Value = UserId;
-			myCommand.Parameters.Add (idUsers);
+			SqlParameter userIdParameter = new SqlParameter ();
+			userIdParameter.ParameterName = "@ColUserId";
+			userIdParameter.Value = UserId;
+			myCommand.Parameters.Add (userIdParameter);
 
 			SqlParameter firstnameParameter = new SqlParameter ();
 			firstnameParameter.ParameterName = "@ColNameFirst";
